@@ -29,7 +29,7 @@ Partial Class HelpForm
         '
         Me.Label1.Location = New System.Drawing.Point(12, 9)
         Me.Label1.Name = "Label1"
-        Me.Label1.Size = New System.Drawing.Size(310, 150)
+        Me.Label1.Size = New System.Drawing.Size(310, 110)
         Me.Label1.TabIndex = 0
         Me.Label1.Text = "Type the device's IP address or host name into the host field, then press ""Start update"" " & _
             "to write the built-in firmware image into the device and verify it." & vbCrLf & vbCrLf & _
@@ -40,7 +40,7 @@ Partial Class HelpForm
         '
         Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
         Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
-        Me.ClientSize = New System.Drawing.Size(334, 168)
+        Me.ClientSize = New System.Drawing.Size(334, 128)
         Me.Controls.Add(Me.Label1)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
         Me.MaximizeBox = False
