@@ -8,7 +8,7 @@ Module FormTesting
     ''' The built-in image as the file that My Project/Resources.resx reads.
     ''' </summary>
     Function ImageFile() As Byte()
-        Return File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SoldesLight16_Patch.sne"))
+        Return File.ReadAllBytes(Path.Combine(Path.GetDirectoryName(GetType(FormTesting).Assembly.Location), "SoldesLight16_Patch.sne"))
     End Function
 
     ''' <summary>

@@ -1,0 +1,62 @@
+Public Class DeviceTests
+
+    ''' <summary>
+    ''' Runs a test against the stand-in device on loopback port 5432.
+    ''' </summary>
+    Private Shared Sub WithDevice(ByVal test As Action(Of DeviceStandIn.Device))
+        Dim device As New DeviceStandIn.Device()
+        Using udp As New UdpClient(New IPEndPoint(IPAddress.Loopback, 5432))
+            Tasks.Task.Run(Sub() device.Serve(udp))
+            OnFormThread(Sub() test(device))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub StartUpdate_WritesAndVerifiesTheBuiltInImage()
+        WithDevice(Sub(device)
+                       Using form As New AppForm()
+                           form.Show()
+                           form.TextBox_hostname.Text = "127.0.0.1"
+                           form.Button_update.PerformClick()
+                           Pump(Function() form.Button_exit.Enabled, 60)
+                           Assert.Equal("Gerät wurde neu gestartet, Update erfolgreich", form.Text2.Text)
+                           Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
+                           Assert.Equal(ImageFile(), device.Flash)
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub WriteMac_WritesTheSixBytesAndTheMarker()
+        WithDevice(Sub(device)
+                       Using form As New AppForm()
+                           form.Show()
+                           form.TextBox_hostname.Text = "127.0.0.1"
+                           form.TextBox_MAC.Text = "02-AB-CD-EF-12-3F"
+                           form.Button_MAC.PerformClick()
+                           Pump(Function() form.Button_exit.Enabled, 20)
+                           Assert.Equal("Update OK, Starte Gerät neu ... OK", form.Text2.Text)
+                           Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
+                           Assert.Equal(New Byte() {&H2, &HAB, &HCD, &HEF, &H12, &H3F}, device.Eeprom.Take(6).ToArray())
+                           Assert.Equal(&HFF, device.Eeprom(&H100))
+                       End Using
+                   End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub StartUpdate_EndsRedWhenTheDeviceDoesNotAnswer()
+        Using silent As New UdpClient(New IPEndPoint(IPAddress.Loopback, 5432))
+            OnFormThread(Sub()
+                             Using form As New AppForm()
+                                 form.Show()
+                                 form.TextBox_hostname.Text = "127.0.0.1"
+                                 form.Button_update.PerformClick()
+                                 Pump(Function() form.Button_exit.Enabled, 20)
+                                 Assert.Equal("Timeout - Keine Antwort vom Gerät", form.Text2.Text)
+                                 Assert.Equal(Color.Red, form.Text2.BackColor)
+                                 Assert.True(form.Button_update.Enabled)
+                             End Using
+                         End Sub)
+        End Using
+    End Sub
+End Class
