@@ -161,26 +161,27 @@ Public Class AppForm
 
 
     ''' <summary>
-    ''' Resets the progress and status and checks that the host and MAC fields are not empty.
+    ''' Checks that the host and MAC fields are not empty. An empty field gives a warning and False,
+    ''' and nothing else changes; otherwise the progress and status are reset and True is returned.
     ''' </summary>
-    Private Sub Pruefe_Daten()
+    Private Function Pruefe_Daten() As Boolean
+
+        If TextBox_hostname.Text = "" Then
+            MsgBox("Bitte IP-Adresse oder Hostname ins Feld eingeben !", MsgBoxStyle.OkOnly, "Benutzereingabe erforderlich")
+            Return False
+        End If
+
+        If TextBox_MAC.Text = "" Then
+            MsgBox("Bitte MAC-Adresse in Form 00-50-C2-9D-B1-23 ins Feld eingeben !", MsgBoxStyle.OkOnly, "Benutzereingabe erforderlich")
+            Return False
+        End If
 
         Button_exit.Enabled = False
         ProgressBar1.Value = 1      'Fortschritts-Symbol aktualisieren
         ProgressBar1.Maximum = 10
         Text2.BackColor = color_standard
-
-        If TextBox_hostname.Text = "" Then
-            MsgBox("Bitte IP-Adresse oder Hostname ins Feld eingeben !", MsgBoxStyle.OkOnly, "Benutzereingabe erforderlich")
-            Exit Sub
-        End If
-
-        If TextBox_MAC.Text = "" Then
-            MsgBox("Bitte MAC-Adresse in Form 00-50-C2-9D-B1-23 ins Feld eingeben !", MsgBoxStyle.OkOnly, "Benutzereingabe erforderlich")
-            Exit Sub
-        End If
-
-    End Sub
+        Return True
+    End Function
 
     ''' <summary>
     ''' Resolves the host, resets the device, sends the bootloader command and starts receiving.
@@ -260,7 +261,7 @@ Public Class AppForm
     End Sub
 
     Private Sub Button_update_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_update.Click
-        Pruefe_Daten()
+        If Not Pruefe_Daten() Then Exit Sub
         ' 967 is the state reached after a successful update.
         ProgressBar1.Maximum = 967
         Button_update.Enabled = False
@@ -269,7 +270,7 @@ Public Class AppForm
     End Sub
 
     Private Sub Button_MAC_Click(sender As System.Object, e As System.EventArgs) Handles Button_MAC.Click
-        Pruefe_Daten()
+        If Not Pruefe_Daten() Then Exit Sub
         ProgressBar1.Maximum = 10
         state = 1000
         suche_Soldes()
