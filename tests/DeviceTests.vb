@@ -11,14 +11,21 @@ Public Class DeviceTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' Shows the form, puts loopback into the host field and clicks the button, until the run ends.
+    ''' </summary>
+    Private Shared Sub RunOnLoopback(ByVal form As AppForm, ByVal button As Button)
+        form.Show()
+        form.TextBox_hostname.Text = "127.0.0.1"
+        button.PerformClick()
+        Pump(Function() form.Button_exit.Enabled, 60)
+    End Sub
+
     <Fact>
     Public Sub StartUpdate_WritesAndVerifiesTheBuiltInImage()
         WithDevice(Sub(device)
                        Using form As New AppForm()
-                           form.Show()
-                           form.TextBox_hostname.Text = "127.0.0.1"
-                           form.Button_update.PerformClick()
-                           Pump(Function() form.Button_exit.Enabled, 60)
+                           RunOnLoopback(form, form.Button_update)
                            Assert.Equal("Gerät wurde neu gestartet, Update erfolgreich", form.Text2.Text)
                            Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
                            Assert.Equal(ImageFile(), device.Flash)
@@ -30,11 +37,8 @@ Public Class DeviceTests
     Public Sub WriteMac_WritesTheSixBytesAndTheMarker()
         WithDevice(Sub(device)
                        Using form As New AppForm()
-                           form.Show()
-                           form.TextBox_hostname.Text = "127.0.0.1"
                            form.TextBox_MAC.Text = "02-AB-CD-EF-12-3F"
-                           form.Button_MAC.PerformClick()
-                           Pump(Function() form.Button_exit.Enabled, 20)
+                           RunOnLoopback(form, form.Button_MAC)
                            Assert.Equal("Update OK, Starte Gerät neu ... OK", form.Text2.Text)
                            Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
                            Assert.Equal(New Byte() {&H2, &HAB, &HCD, &HEF, &H12, &H3F}, device.Eeprom.Take(6).ToArray())
@@ -48,10 +52,7 @@ Public Class DeviceTests
         Using silent As New UdpClient(New IPEndPoint(IPAddress.Loopback, 5432))
             OnFormThread(Sub()
                              Using form As New AppForm()
-                                 form.Show()
-                                 form.TextBox_hostname.Text = "127.0.0.1"
-                                 form.Button_update.PerformClick()
-                                 Pump(Function() form.Button_exit.Enabled, 20)
+                                 RunOnLoopback(form, form.Button_update)
                                  Assert.Equal("Timeout - Keine Antwort vom Gerät", form.Text2.Text)
                                  Assert.Equal(Color.Red, form.Text2.BackColor)
                                  Assert.True(form.Button_update.Enabled)
