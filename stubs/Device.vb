@@ -1,10 +1,6 @@
 ' Stand-in for the device: its network bootloader as AppForm.vb drives it over UDP, with the
 ' flash and the EEPROM kept in memory. It is not the device's firmware.
 ' Arguments: address (default 127.0.0.1) and port (default 5432).
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Security.Cryptography
-
 Public Class Device
     Public Flash(61439) As Byte
     Public Eeprom(511) As Byte
@@ -33,7 +29,9 @@ Public Class Device
     ''' Carries out one command and gives its reply, or Nothing where the device sends none.
     ''' </summary>
     Private Function Answer(ByVal d() As Byte) As Byte()
-        Dim length As Integer = If(d.Length >= 3, d(1) * 256 + d(2), 0)
+        ' The two bytes after the command letter, high byte first: the address of "A", the length
+        ' of "B" and "g".
+        Dim highLow As Integer = If(d.Length >= 3, d(1) * 256 + d(2), 0)
         Select Case Chr(d(0))
             Case "R"
                 Console.WriteLine("RST: restart")
@@ -49,20 +47,20 @@ Public Class Device
                     Flash(i) = &HFF
                 Next
             Case "A"
-                pointer = length
+                pointer = highLow
                 Console.WriteLine("A: address " & pointer.ToString("X4"))
             Case "B"
                 If Chr(d(3)) = "E" Then
-                    Console.WriteLine("B: EEPROM " & pointer.ToString("X4") & ": " & BitConverter.ToString(d, 4, length))
-                    Array.Copy(d, 4, Eeprom, pointer, length)
+                    Console.WriteLine("B: EEPROM " & pointer.ToString("X4") & ": " & BitConverter.ToString(d, 4, highLow))
+                    Array.Copy(d, 4, Eeprom, pointer, highLow)
                 Else
-                    Array.Copy(d, 4, Flash, pointer, length)
+                    Array.Copy(d, 4, Flash, pointer, highLow)
                 End If
-                pointer += length
+                pointer += highLow
             Case "g"
-                Dim data(length - 1) As Byte
-                Array.Copy(If(Chr(d(3)) = "E", Eeprom, Flash), pointer, data, 0, length)
-                pointer += length
+                Dim data(highLow - 1) As Byte
+                Array.Copy(If(Chr(d(3)) = "E", Eeprom, Flash), pointer, data, 0, highLow)
+                pointer += highLow
                 Return data
             Case "E"
                 Dim sha As String = BitConverter.ToString(SHA256.Create().ComputeHash(Flash)).Replace("-", "").ToLower()
