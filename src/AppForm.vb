@@ -245,7 +245,8 @@ Public Class AppForm
             ProgressBar1.Value += 1
 
             RXEnabled = True
-            BackgroundWorker1.RunWorkerAsync()
+            ' A worker still waiting from an earlier run receives this run's replies.
+            If Not BackgroundWorker1.IsBusy Then BackgroundWorker1.RunWorkerAsync()
 
         Catch ex As Exception
             ' This matches only the German wording of the exception text. Every other failure only
@@ -280,9 +281,11 @@ Public Class AppForm
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         zeit += 1
         ' The designer sets no Interval, so the default of 100 ms applies. 30 ticks without a
-        ' reply is therefore about 3 s. zeit is reset on every reply.
+        ' reply is therefore about 3 s. zeit is reset on every reply. State 0 ends the run, so a
+        ' late reply is ignored.
         If zeit = 30 Then
             Timer1.Stop()
+            state = 0
             ProgressBar1.Value = 0
             Button_exit.Enabled = True
             Button_update.Enabled = True

@@ -25,10 +25,13 @@ Public Class DeviceTests
     Public Sub StartUpdate_WritesAndVerifiesTheBuiltInImage()
         WithDevice(Sub(device)
                        Using form As New AppForm()
-                           RunOnLoopback(form, form.Button_update)
-                           Assert.Equal("Gerät wurde neu gestartet, Update erfolgreich", form.Text2.Text)
-                           Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
-                           Assert.Equal(ImageFile(), device.Flash)
+                           ' The second run starts while the first run's receiver still waits.
+                           For run As Integer = 1 To 2
+                               RunOnLoopback(form, form.Button_update)
+                               Assert.Equal("Gerät wurde neu gestartet, Update erfolgreich", form.Text2.Text)
+                               Assert.Equal(Color.LawnGreen, form.Text2.BackColor)
+                               Assert.Equal(ImageFile(), device.Flash)
+                           Next
                        End Using
                    End Sub)
     End Sub
@@ -56,6 +59,12 @@ Public Class DeviceTests
                                  Assert.Equal("Timeout - Keine Antwort vom Gerät", form.Text2.Text)
                                  Assert.Equal(Color.Red, form.Text2.BackColor)
                                  Assert.True(form.Button_update.Enabled)
+                                 ' A late reply does not carry the ended run on.
+                                 Dim program As New IPEndPoint(IPAddress.Any, 0)
+                                 silent.Receive(program)
+                                 silent.Send({13}, 1, program)
+                                 Pump(Function() False, 1)
+                                 Assert.Equal("Timeout - Keine Antwort vom Gerät", form.Text2.Text)
                              End Using
                          End Sub)
         End Using
