@@ -302,19 +302,21 @@ Public Class AppForm
     End Sub
 
     ''' <summary>
-    ''' Runs off the UI thread and only stores the datagram. It returns on the first non-empty one,
-    ''' so RunWorkerCompleted handles exactly one reply on the UI thread.
+    ''' Runs off the UI thread and only hands the datagram on as its result. It returns on the first
+    ''' non-empty one, so RunWorkerCompleted handles exactly one reply on the UI thread. A failed
+    ''' receive is shown and marked as cancelled, so no reply is handled for it.
     ''' </summary>
     Private Sub BackgroundWorker1_DoWork(ByVal sender As System.Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackgroundWorker1.DoWork
         Try
             While RXEnabled
-                daten = udpClient.Receive(RemoteIpEndPoint)
-                If daten.Length <> 0 Then
+                e.Result = udpClient.Receive(RemoteIpEndPoint)
+                If e.Result.Length <> 0 Then
                     Exit Sub
                 End If
             End While
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical)
+            e.Cancel = True
         End Try
     End Sub
 
@@ -339,11 +341,14 @@ Public Class AppForm
             '                   Byte 2 gibt in Anzahl gesendeter Bloecke an
             '
 
-            If state = 0 Then
+            If state = 0 Or e.Cancelled Then
                 ' After Ende sets state to 0, a late reply ends here without restarting the
-                ' receiver, which stops the receive loop.
+                ' receiver, which stops the receive loop. So does a failed receive.
                 Exit Sub
             End If
+            ' Only this handler sets daten, on the UI thread, so the next receive cannot change it
+            ' while it is handled.
+            daten = e.Result
 
             ' Einschalten des receives, da ausgeschaltet bei Empfang eines Datagrammes
             RXEnabled = True
