@@ -249,10 +249,15 @@ Public Class AppForm
             If Not BackgroundWorker1.IsBusy Then BackgroundWorker1.RunWorkerAsync()
 
         Catch ex As Exception
-            ' This matches only the German wording of the exception text. Every other failure only
-            ' turns the status red and re-enables the buttons.
-            If ex.Message = "Der angegebene Host ist unbekannt" Then
+            ' The timeout is stopped and the run ended first, so the status stays red and a late
+            ' reply is ignored. A host that does not resolve gets its own message, every other
+            ' failure the exception's text.
+            Timer1.Stop()
+            state = 0
+            If TypeOf ex Is SocketException AndAlso CType(ex, SocketException).SocketErrorCode = SocketError.HostNotFound Then
                 MsgBox("Connect to device failed, check hostname", MsgBoxStyle.Critical)
+            Else
+                MsgBox(ex.Message, MsgBoxStyle.Critical)
             End If
             Text2.BackColor = color_red
             Button_update.Enabled = True
