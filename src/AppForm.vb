@@ -125,10 +125,12 @@ Public Class AppForm
                 Button_update.Enabled = False
                 Text1.Text = ""
                 Text1.Refresh()
+                fssource.Close()
                 Exit Sub
             End If
 
             fssource.Read(bytes, 0, 61440)
+            fssource.Close()
             Text1.Text = dateiname
             Text1.Refresh()
             Text2.BackColor = color_standard
