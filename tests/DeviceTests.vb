@@ -39,7 +39,14 @@ Public Class DeviceTests
     <Fact>
     Public Sub WriteMac_WritesTheSixBytesAndTheMarker()
         WithDevice(Sub(device)
-                       Using form As New AppForm()
+                       Using form As New AppForm(), warningCloser As New System.Windows.Forms.Timer() With {.Interval = 200}
+                           ' An empty field gives a modal warning, closed here as a user would, and
+                           ' nothing more.
+                           AddHandler warningCloser.Tick, Sub() Application.OpenForms.OfType(Of Form)().Where(Function(open) open IsNot form).ToList().ForEach(Sub(open) open.Close())
+                           warningCloser.Start()
+                           form.TextBox_MAC.Text = ""
+                           RunOnLoopback(form, form.Button_MAC)
+                           Assert.Equal("", form.Text2.Text)
                            form.TextBox_MAC.Text = "02-AB-CD-EF-12-3F"
                            RunOnLoopback(form, form.Button_MAC)
                            Assert.Equal("Update OK, Starte Gerät neu ... OK", form.Text2.Text)
