@@ -90,7 +90,7 @@ Public Class AppForm
     End Sub
 
 
-    Private Sub Button1_load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_load.Click
+    Private Sub Button_load_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_load.Click
         ' Datei öffnen und überprüfen auf Kompatibilität
         ' Wir benötigen eine Update-Datei
 
@@ -155,7 +155,7 @@ Public Class AppForm
     ''' <summary>
     ''' End terminates the process at once, without closing the form normally.
     ''' </summary>
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_exit.Click
+    Private Sub Button_exit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_exit.Click
         ' Run exit code.
         udpClient.Close()
         End
