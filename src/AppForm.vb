@@ -335,7 +335,7 @@ Public Class AppForm
 
 
         Try
-            Dim calculated_flashpos_begin, calculated_flashpos_end, index, fehler, ms, element As Integer
+            Dim mac_byte1, mac_byte2, mac_byte3, mac_byte4, mac_byte5, mac_byte6 As Integer
             Dim telegram As String
 
             '---------------------------
@@ -581,17 +581,17 @@ Public Class AppForm
                         ' "00-50-C2-9D-BF-FF" gives 00, 50, C2, 9D, BF, FF. Non-hex text throws
                         ' and ends in the Catch below.
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 1, 2)
-                        element = CLng("&H" + telegram)
+                        mac_byte1 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 4, 2)
-                        ms = CLng("&H" + telegram)
+                        mac_byte2 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 7, 2)
-                        fehler = Byte.Parse(Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 7, 2), NumberStyles.HexNumber)
+                        mac_byte3 = Byte.Parse(Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 7, 2), NumberStyles.HexNumber)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 10, 2)
-                        index = CLng("&H" + telegram)
+                        mac_byte4 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 13, 2)
-                        calculated_flashpos_begin = CLng("&H" + telegram)
+                        mac_byte5 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 16, 2)
-                        calculated_flashpos_end = CLng("&H" + telegram)
+                        mac_byte6 = CLng("&H" + telegram)
 
 
                         ' This gives 11 bytes. The header follows the block write, with length 6
@@ -602,12 +602,12 @@ Public Class AppForm
                         bytCommand(1) = 0
                         bytCommand(2) = 6
                         bytCommand(3) = &H45
-                        bytCommand(4) = element
-                        bytCommand(5) = ms
-                        bytCommand(6) = fehler
-                        bytCommand(7) = index
-                        bytCommand(8) = calculated_flashpos_begin
-                        bytCommand(9) = calculated_flashpos_end
+                        bytCommand(4) = mac_byte1
+                        bytCommand(5) = mac_byte2
+                        bytCommand(6) = mac_byte3
+                        bytCommand(7) = mac_byte4
+                        bytCommand(8) = mac_byte5
+                        bytCommand(9) = mac_byte6
 
 
                         udpClient.Send(bytCommand, bytCommand.Length)
