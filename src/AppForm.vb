@@ -585,7 +585,7 @@ Public Class AppForm
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 4, 2)
                         mac_byte2 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 7, 2)
-                        mac_byte3 = Byte.Parse(Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 7, 2), NumberStyles.HexNumber)
+                        mac_byte3 = Byte.Parse(telegram, NumberStyles.HexNumber)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 10, 2)
                         mac_byte4 = CLng("&H" + telegram)
                         telegram = Microsoft.VisualBasic.Mid(TextBox_MAC.Text, 13, 2)
