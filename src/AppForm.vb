@@ -303,9 +303,8 @@ Public Class AppForm
     End Sub
 
     Private Sub AppForm_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' The string is converted to Integer on assignment. The port must be set before
-        ' suche_Soldes connects.
-        GLOINTPORT = "5432"        ' Welcher Port zu verwenden ist wird zentral bestimmt.
+        ' The port must be set before suche_Soldes connects.
+        GLOINTPORT = 5432        ' Welcher Port zu verwenden ist wird zentral bestimmt.
     End Sub
 
     ''' <summary>
