@@ -391,7 +391,7 @@ Public Class AppForm
                     '
                     If daten.Length >= 3 Then
                         If Chr(daten(0)) = "Y" Then
-                            Blocksize = Asc(Chr(daten(2)))
+                            Blocksize = daten(2)
                             ' Any other size falls out of the Select into korrektur, which aborts
                             ' the sequence.
                             If Blocksize <> 128 Then
