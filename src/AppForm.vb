@@ -43,9 +43,6 @@ Public Class AppForm
     End Sub
 
     Private Sub Form1_Load(sender As Object, e As EventArgs) Handles Me.Load
-        Dim OSVersion As String
-        Dim ofDotNET As CultureInfo
-
         Text1.Enabled = False
 
         color_red = Color.Red
@@ -59,9 +56,7 @@ Public Class AppForm
            61440)
 
         'Anpassung der Sprache
-        OSVersion = System.Threading.Thread.CurrentThread.CurrentCulture.Name
-        ofDotNET = New CultureInfo(OSVersion)
-        If (ofDotNET.TwoLetterISOLanguageName = "de") Then
+        If (Thread.CurrentThread.CurrentCulture.TwoLetterISOLanguageName = "de") Then
             Button_exit.Text = "Beenden"
             Button_update.Text = "Starte Update"
             Button_load.Text = "Datei laden"
