@@ -512,7 +512,7 @@ Public Class AppForm
                             End If
                         Next
                         If telegrammtrue = False Then
-                            GoTo Korrektur
+                            GoTo korrektur
                         End If
 
                         ' After the last of the 480 blocks matches, the bootloader is left. State
